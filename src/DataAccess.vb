@@ -95,7 +95,7 @@ Public Class DataAccess
            End Set
        End Property
 
-       Public Function ExecuteNonQuery(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0) As Integer
+       Public Function ExecuteNonQuery(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0, Optional ByVal paoParams() As SqlParameter = Nothing) As Integer
 
            Try
                ' When Util.GetDTString yields an empty string for sSQL, the function exits with
@@ -108,7 +108,8 @@ Public Class DataAccess
                    oCmd.Connection = oCnn
                    oCmd.CommandText = sSQL
                    If piTimeOutSeconds > 0 Then oCmd.CommandTimeout = piTimeOutSeconds
-                   oCmd.Prepare()
+                   ' A command with parameters goes unprepared, so the server gets it as sp_executesql.
+                   If paoParams Is Nothing Then oCmd.Prepare() Else oCmd.Parameters.AddRange(paoParams)
                    Dim iCount As Integer = oCmd.ExecuteNonQuery()
                    ExecuteNonQuery = iCount
                End If
@@ -203,7 +204,7 @@ Public Class DataAccess
            End Try
        End Function
 
-       Public Function ExecuteDT(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0) As DataTable
+       Public Function ExecuteDT(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0, Optional ByVal paoParams() As SqlParameter = Nothing) As DataTable
            Dim oRes As DataTable = Nothing
            Dim oDA As New SqlDataAdapter
            Dim dt As New DataTable
@@ -214,6 +215,7 @@ Public Class DataAccess
                If OpenConnection() Then
                    oDA.SelectCommand = New SqlCommand(sSQL, oCnn)
                    If piTimeOutSeconds > 0 Then oDA.SelectCommand.CommandTimeout = piTimeOutSeconds
+                   If paoParams IsNot Nothing Then oDA.SelectCommand.Parameters.AddRange(paoParams)
                    oDA.Fill(dt)
                    ' As in ExecuteDS, Nothing is returned on any failure and the DataTable
                    ' outlives the closed connection.

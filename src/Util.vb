@@ -67,6 +67,8 @@ Public Class Util
             WebPRIRARENAdmin = 12
             WebService = 14
             WebKiosk = 15
+            DBSPop97 = 16
+            Library = 17
         End Enum
 
         Public Enum ModuleID
