@@ -8,7 +8,7 @@ Public Class DataAccess
 
        Private sConnString As String
        Private oCnn As SqlConnection
-       Private oSecurity As New Security("YOUR_ENCRYPTION_KEY")
+       Private oSecurity As New Security("PLACEHOLDER-ACCESS-KEY")
        Private oCmd As SqlCommand
        Private oDA As SqlDataAdapter
 
@@ -394,7 +394,7 @@ Public Class DataAccess
                        If IsDate(sTime) Then
                            Return sTime
                        Else
-                           CheckTime = Format(Convert.ToDateTime(GetDTSystemDateTime).ToShortTimeString, "HH:mm")
+                           CheckTime = Format(Convert.ToDateTime(GetDTSystemDateTime), "HH:mm")
                        End If
                    End If
                End If

@@ -3,7 +3,8 @@ Imports System.Security
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Helpers of the tests: a run of code under app settings of its own, and a new folder for logs.
+''' Helpers of the tests: a run of code under app settings of its own, the stand-in's database,
+''' and a new folder for logs.
 ''' </summary>
 Public Module TestSupport
     ''' <summary>
@@ -26,6 +27,19 @@ Public Module TestSupport
         Finally
             AppDomain.Unload(loDomain)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' The connection string of the SQL Server stand-in that test.sh started, encrypted as DataAccess reads it.
+    ''' </summary>
+    Public Function StandInConnString() As String
+        Dim lsPort As String = Environment.GetEnvironmentVariable("PRIRAREN_STANDIN_PORT")
+        If lsPort Is Nothing Then Throw New InvalidOperationException("Run the tests with test.sh, which starts the SQL Server stand-in")
+        Return New PRIRAREN.Security("PLACEHOLDER-ACCESS-KEY").Encrypt("Data Source=127.0.0.1," & lsPort & ";Initial Catalog=PRIRAREN;User ID=sa;Password=standin")
+    End Function
+
+    Public Function NewDataAccess() As PRIRAREN.DataAccess
+        Return New PRIRAREN.DataAccess("YOUR_CALLER_KEY", StandInConnString())
     End Function
 
     Public Function NewFolder() As String
