@@ -27,7 +27,7 @@ Partial Public Class CCommSettings
 
     '***   Encryption fields
     Private msK As String
-    Private Const msKS As String = "ENCRYPTION_KEY_PLACEHOLDER"
+    Private Const msKS As String = "PLACEHOLDER-ACCESS-KEY"
 
     Public Sub New(ByVal psK As String, ByRef poCData As DataAccess, ByVal peModuleID As ModuleID, ByVal piFacilityID As Integer)
         MyBase.New()
