@@ -1,5 +1,6 @@
 #!/usr/bin/env bash
-# Builds PRIRAREN and runs all its tests under Mono, installing Debian's mono-complete when missing.
+# Builds PRIRAREN, its SQL Server stand-in and its example, and runs all the tests under Mono,
+# installing Debian's mono-complete when it is missing.
 # The tests that need a database reach the SQL Server stand-in of stubs/, started here on a free
 # port of 127.0.0.1 with a new database made from src/Schema.sql, and stopped at the end.
 set -euo pipefail
@@ -10,6 +11,7 @@ if ! command -v mono >/dev/null; then
 fi
 export MONO_IOMAP=all
 dotnet build stubs/SqlServerStandIn -c Release
+dotnet build example -c Release
 port=$((20000 + RANDOM % 20000))
 while (exec 3<>/dev/tcp/127.0.0.1/$port) 2>/dev/null; do port=$((port + 1)); done
 db=$(mktemp -d)/priraren.db
