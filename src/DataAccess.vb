@@ -237,17 +237,19 @@ Public Class DataAccess
 
        Public Function ExecuteDR(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0) As SqlDataReader
            Dim oRes As SqlDataReader = Nothing
+           Dim bOpened As Boolean = False
 
            Try
                If Util.GetDTString(sSQL) = "" Then Exit Function
 
                If OpenConnection() Then
+                   bOpened = True
                    oCmd = New SqlCommand(sSQL, oCnn)
                    If piTimeOutSeconds > 0 Then oCmd.CommandTimeout = piTimeOutSeconds
                    ' CommandBehavior.CloseConnection hands the open connection to the reader. It
                    ' stays open after this method returns and closes only when the caller closes
-                   ' the reader, which is why the Finally block here does not call
-                   ' CloseConnection.
+                   ' the reader, which is why the Finally block here calls CloseConnection only
+                   ' when no reader was handed on.
                    oRes = oCmd.ExecuteReader(CommandBehavior.CloseConnection)
                    Return oRes
                End If
@@ -260,6 +262,7 @@ Public Class DataAccess
            Catch ex As System.Exception
                Util.LogError(0, "DataAccess.ExecuteDR", 130021, ex.Source & vbTab & ex.Message.ToString & vbTab & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
            Finally
+               If bOpened And oRes Is Nothing Then CloseConnection()
            End Try
        End Function
 
@@ -324,9 +327,9 @@ Public Class DataAccess
            Try
                sSQL = "SELECT dbo.fnPRIRARENGetDate()"
                ' "HH:mm M/d/yyyy" gives a 24-hour time, then month and day without leading zeros
-               ' and a four-digit year. Any exception leaves the empty string set above as the
-               ' result.
-               Dim sDT As String = Format(Me.ExecuteScalar(sSQL), "HH:mm M/d/yyyy")
+               ' and a four-digit year. Any exception, as when a failed query gives -1, which is
+               ' no date, leaves the empty string set above as the result.
+               Dim sDT As String = Format(CDate(Me.ExecuteScalar(sSQL)), "HH:mm M/d/yyyy")
                Return sDT
            Catch ex As System.Exception
                Util.LogError(0, "DataAccess.GetSystemDateTime", 130032, ex.Source & vbTab & ex.Message.ToString & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
@@ -339,7 +342,7 @@ Public Class DataAccess
 
            Try
                sSQL = "SELECT dbo.fnPRIRARENGetDate()"
-               Dim sDT As String = Format(Me.ExecuteScalar(sSQL), "HH:mm")
+               Dim sDT As String = Format(CDate(Me.ExecuteScalar(sSQL)), "HH:mm")
                Return sDT
            Catch ex As System.Exception
                Util.LogError(0, "DataAccess.GetSystemTime", 130033, ex.Source & vbTab & ex.Message.ToString & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
@@ -440,9 +443,9 @@ Public Class DataAccess
                            sHour = "0" & sHour
                        End If
                        ' "930" becomes 09:30 on today's date, formatted like the other results.
-                       sTime = Format(Convert.ToDateTime(sHour & ":" & sTemp & " " & Today), "HH:mm M/d/yyyy")
+                       sTime = sHour & ":" & sTemp & " " & Today
                        If IsDate(sTime) Then
-                           Return sTime
+                           Return Format(Convert.ToDateTime(sTime), "HH:mm M/d/yyyy")
                        Else
                            CheckDateTime = Format(Convert.ToDateTime(GetDTSystemDateTime), "HH:mm M/d/yyyy")
                        End If

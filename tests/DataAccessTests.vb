@@ -115,6 +115,7 @@ Public Class DataAccessTests
         Assert.Equal("21:30 3/4/2020", moData.CheckDateTime("3/4/2020 9:30 PM"))
         Assert.Equal("9:30 " & Today(), moData.CheckDateTime("9:30"))
         Assert.InRange(Convert.ToDateTime(moData.CheckDateTime("")), Now.AddMinutes(-2), Now.AddMinutes(1))
+        Assert.InRange(Convert.ToDateTime(moData.CheckDateTime("9960")), Now.AddMinutes(-2), Now.AddMinutes(1))
     End Sub
 
     <Fact>
