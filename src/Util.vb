@@ -743,6 +743,7 @@ Public Class Util
         ' in the shared msTraceFile for the life of the process. A process that runs past midnight
         ' keeps appending to the first day's file, and later changes to TraceFilePath or
         ' TraceFileName are not picked up.
+        SyncLock GetType(Util)
         If msTraceFile = "" Then
             Dim sTracePath As String = ""
             Try
@@ -770,6 +771,7 @@ Public Class Util
             msTraceFile = sTracePath & msTraceFile & "_" & Today.Year.ToString() & "_" & Today.Month.ToString() & "_" & _
                           Today.Day.ToString() & ".Log"
         End If
+        End SyncLock
 
         Try
             ' Opens the file in append mode, creating it if missing. It is opened and closed on
@@ -785,11 +787,13 @@ Public Class Util
             oSWr.Close()
         Catch oEx As Exception
             '   Trap any error
+            SyncLock GetType(Util)
             If moEventLog Is Nothing Then moEventLog = New EventLog()
             moEventLog.Source = "Application"
             moEventLog.WriteEntry(oEx.Message)
             moEventLog.Close()
             moEventLog = Nothing
+            End SyncLock
         Finally
             oSWr = Nothing
         End Try
@@ -870,11 +874,13 @@ Public Class Util
             oSWr.Close()
         Catch oEx As Exception
             '   Trap any error
+            SyncLock GetType(Util)
             If moEventLog Is Nothing Then moEventLog = New EventLog()
-            moEventLog.Source = psMethodName
-            moEventLog.WriteEntry(oEx.Message)
+            moEventLog.Source = "Application"
+            moEventLog.WriteEntry(psMethodName & vbTab & oEx.Message)
             moEventLog.Close()
             moEventLog = Nothing
+            End SyncLock
         Finally
             oSWr = Nothing
         End Try
