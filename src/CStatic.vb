@@ -581,7 +581,7 @@ Public Class CStatic
             If Not lbRet Then Exit Function
             lbRet = GetHospValue(loDT, "HOSPITAL", "AUTO CLOCK DINNER END TIME", mdtEndTimeDinner, "12:00:00 AM", "Break, Lunch And Dinner Start and End Times.  Enter 12:00:00 AM to disable")
             If Not lbRet Then Exit Function
-            lbRet = GetHospValue(loDT, "HOSPITAL", "AUTO CLOCK STANDARD BREAK TIME", mshStandardBreakTime, "12:00:00 AM", "Break, Lunch And Dinner Start and End Times.  Enter 12:00:00 AM to disable")
+            lbRet = GetHospValue(loDT, "HOSPITAL", "AUTO CLOCK STANDARD BREAK TIME", mshStandardBreakTime, "0", "")
             If Not lbRet Then Exit Function
             ' Standard durations are in minutes; lunch and dinner default to 30.
             lbRet = GetHospValue(loDT, "HOSPITAL", "AUTO CLOCK STANDARD LUNCH TIME", mshStandardLunchTime, "30", "")
