@@ -110,8 +110,7 @@ Public Class DataAccess
                    If piTimeOutSeconds > 0 Then oCmd.CommandTimeout = piTimeOutSeconds
                    ' A command with parameters goes unprepared, so the server gets it as sp_executesql.
                    If paoParams Is Nothing Then oCmd.Prepare() Else oCmd.Parameters.AddRange(paoParams)
-                   Dim iCount As Integer = oCmd.ExecuteNonQuery()
-                   ExecuteNonQuery = iCount
+                   ExecuteNonQuery = oCmd.ExecuteNonQuery()
                End If
            Catch ex As SqlException
                Util.LogError(0, "DataAccess.ExecuteNonQuery", 130001, ex.Source & vbTab & ex.Message.ToString & ".  SQL = " & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
@@ -151,8 +150,7 @@ Public Class DataAccess
                    If sCmdType <> "SP" Then
                        oCmd.Prepare()
                    End If
-                   Dim oResult As Object = oCmd.ExecuteScalar()
-                   ExecuteScalar = oResult
+                   ExecuteScalar = oCmd.ExecuteScalar()
                End If
            Catch ex As SqlException
                Util.LogError(0, "DataAccess.ExecuteScalar", 130005, ex.Source & vbTab & ex.Message.ToString & vbTab & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
@@ -173,7 +171,6 @@ Public Class DataAccess
        End Function
 
        Public Function ExecuteDS(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0) As DataSet
-           Dim oRes As DataSet = Nothing
            ' This local adapter hides the oDA field and is disposed in Finally.
            Dim oDA As New SqlDataAdapter
            Dim ds As New DataSet
@@ -205,7 +202,6 @@ Public Class DataAccess
        End Function
 
        Public Function ExecuteDT(ByVal sSQL As String, Optional ByVal piTimeOutSeconds As Integer = 0, Optional ByVal paoParams() As SqlParameter = Nothing) As DataTable
-           Dim oRes As DataTable = Nothing
            Dim oDA As New SqlDataAdapter
            Dim dt As New DataTable
 
@@ -329,8 +325,7 @@ Public Class DataAccess
                ' "HH:mm M/d/yyyy" gives a 24-hour time, then month and day without leading zeros
                ' and a four-digit year. Any exception, as when a failed query gives -1, which is
                ' no date, leaves the empty string set above as the result.
-               Dim sDT As String = Format(CDate(Me.ExecuteScalar(sSQL)), "HH:mm M/d/yyyy")
-               Return sDT
+               Return Format(CDate(Me.ExecuteScalar(sSQL)), "HH:mm M/d/yyyy")
            Catch ex As System.Exception
                Util.LogError(0, "DataAccess.GetSystemDateTime", 130032, ex.Source & vbTab & ex.Message.ToString & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
            End Try
@@ -342,8 +337,7 @@ Public Class DataAccess
 
            Try
                sSQL = "SELECT dbo.fnPRIRARENGetDate()"
-               Dim sDT As String = Format(CDate(Me.ExecuteScalar(sSQL)), "HH:mm")
-               Return sDT
+               Return Format(CDate(Me.ExecuteScalar(sSQL)), "HH:mm")
            Catch ex As System.Exception
                Util.LogError(0, "DataAccess.GetSystemTime", 130033, ex.Source & vbTab & ex.Message.ToString & sSQL & vbTab & "Stack = " & ex.StackTrace, "", "")
            End Try
@@ -379,9 +373,6 @@ Public Class DataAccess
                    ' A colon third from the end, as in "9:30" or "14:05", means the text is
                    ' returned as typed, without reformatting.
                    If Microsoft.VisualBasic.Left(sTemp, 1) = ":" Then
-                       If InStr(psTempTime, "/") = 0 Then
-                           psTempTime = psTempTime
-                       End If
                        Return psTempTime
                    Else
                        ' Without a colon, the last two characters are the minutes and the rest is
