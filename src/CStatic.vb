@@ -473,13 +473,13 @@ Public Class CStatic
             Throw ex
         End Try
     End Function
-    Private Function GetHospValue(ByRef poDT As DataTable, ByVal psGroup As String, ByVal psName As String, ByRef pdtReturn As Double, ByVal psDefault As String, ByVal psComments As String) As Boolean
+    Private Function GetHospValue(ByRef poDT As DataTable, ByVal psGroup As String, ByVal psName As String, ByRef pdblReturn As Double, ByVal psDefault As String, ByVal psComments As String) As Boolean
         Try
             Dim lsValue As String = ""
             GetHospValue = False
             GetHospValue = GetHospValue(poDT, psGroup, psName, lsValue, psDefault, psComments)
 
-            pdtReturn = Convert.ToDouble(lsValue)
+            pdblReturn = Convert.ToDouble(lsValue)
 
         Catch ex As Exception
             LogError(etCommon.ApplicationType.Web, "SystemOptions.CStatic.GetHospValue", 4306, ex.Message, "Stack = " & ex.StackTrace, "")
@@ -507,7 +507,7 @@ Public Class CStatic
             ' psName must be passed in upper case. Otherwise no row matches, the default is
             ' returned, and another row is inserted on every load. Single quotes in the names are
             ' not doubled in this filter.
-            larRows = poDT.Select("Group1 = '" & (psGroup) & "' AND Name1 = '" & (psName) & "'")
+            larRows = poDT.Select("Group1 = '" & psGroup & "' AND Name1 = '" & psName & "'")
             If larRows Is Nothing Then
                 psReturn = psDefault
                 lbFound = False
@@ -652,9 +652,7 @@ Public Class CStatic
         End Try
     End Function
     Private Function InitValidValues() As Boolean
-        Dim loUtil As Util
         Try
-            loUtil = New Util
             InitValidValues = False
 
 
