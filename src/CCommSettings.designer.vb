@@ -38,11 +38,11 @@ Partial Public Class CCommSettings
         'Valid Call
         Try
             If Not (psK = "CLASS_CALL_KEY_PLACEHOLDER") Then
-                Dim poEx As New Exception("Error 100024 - Invalid Call to Class")
+                Dim oEx As New Exception("Error 100024 - Invalid Call to Class")
 
                 LogError(ApplicationType.DBSPop97, "SystemOptions.CCommSettings.New", 100024, "Error Invalid Call to Class")
 
-                Throw poEx
+                Throw oEx
             End If
             Me.msK = psK
         Catch ex As Exception
@@ -80,7 +80,7 @@ Partial Public Class CCommSettings
 #Region " Initialize "
     Private Sub InitClass()
         Try
-            Dim oCSettings As New CGetSettings(Me.msK, moCData, "CCommSettings", 999999997)
+            Dim oCSettings As New CGetSettings(Me.msK, moCData, "CCommSettings", PreDefinedEmpID.PRIRARENCore)
 
             Me.TraceWrite("   InitClass - Starting")
 
@@ -118,7 +118,7 @@ Partial Public Class CCommSettings
         Dim oCS As Security
 
         Try
-            oCS = New Security(Me.msKS)
+            oCS = New Security(msKS)
 
             'Pager and paging options
             Me.TraceWrite("   InitPagerInfo - Starting")
@@ -440,13 +440,13 @@ Partial Public Class CCommSettings
 
         Try
             If Not (pEx Is Nothing) Then 'Is this exception come from other class?
-                lsError = "Sender: " & ("SystemOptions.CCommSettings.") & psSender & vbTab & "Error: " & pEx.Message & vbTab
+                lsError = "Sender: SystemOptions.CCommSettings." & psSender & vbTab & "Error: " & pEx.Message & vbTab
 
                 Call LogError(ApplicationType.DBSPop97, psSender, piErrorID, lsError & vbTab & "Stack: " & pEx.StackTrace)
 
                 Throw pEx
             Else
-                lsError = "Sender: " & ("SystemOptions.CCommSettings.") & psSender & vbTab & "Error: " & psErrorMsg
+                lsError = "Sender: SystemOptions.CCommSettings." & psSender & vbTab & "Error: " & psErrorMsg
 
                 Call LogError(ApplicationType.DBSPop97, psSender, piErrorID, lsError)
 

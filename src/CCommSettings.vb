@@ -79,7 +79,7 @@ Partial Public Class CCommSettings
 
 #Region " Pager & Paging Options Settings "
 
-#Region " Processing Varaibles "
+#Region " Processing Variables "
     ''' <summary>
     ''' Upper-cased right after loading, so compare against upper-case text. A setting left as
     ''' Nothing makes ToUpper throw, and every setting after it in InitPagerInfo goes unread.
