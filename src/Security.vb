@@ -76,10 +76,7 @@ Public Class Security
 
         'Check for empty string.
         If sInString = String.Empty Then
-            strResult = sInString
-            Encrypt = strResult
-            Exit Function
-
+            Return sInString
         End If
 
         ' Create Object
@@ -139,9 +136,7 @@ Public Class Security
         'Check for empty string.
 
         If sInString = String.Empty Then
-            strResult = sInString
-            Decrypt = strResult
-            Exit Function
+            Return sInString
         End If
 
         ' Convert from Base64-String to Byte-Array
